@@ -8,7 +8,7 @@ Public Class WebForm1
     Protected WithEvents type As System.Web.UI.WebControls.DropDownList
     Protected WithEvents gridlines As System.Web.UI.WebControls.DropDownList
     Protected WithEvents WebChart1 As blong.WebControls.WebChart
-    Protected WithEvents Title As System.Web.UI.WebControls.TextBox
+    Protected Shadows Title As System.Web.UI.WebControls.TextBox
 
 #Region " Web Form Designer Generated Code "
 
