@@ -1,5 +1,4 @@
 Imports System.Collections.Specialized
-Imports System.Diagnostics
 Imports System.Net
 Imports System.Text.RegularExpressions
 Imports Xunit
@@ -86,6 +85,36 @@ Public Class SiteTests
             If Form(i) <> "Title" Then Assert.Equal(Form(i + 1), Chosen(page, Form(i)))
         Next
         Assert.Matches("<input type=""text"" name=""Title""", page)
+    End Sub
+
+    ''' <summary>Counts the red, blue and white pixels of the chart drawn for the form with those choices.</summary>
+    Private Function Pixels(ParamArray choices() As String) As Integer()
+        Dim page = site.Post(site.Open(), Form.Concat(choices).ToArray())
+        Dim png = Convert.FromBase64String(Regex.Match(page, "data:image/png;base64,([^""]+)").Groups(1).Value)
+        Dim colours = {Drawing.Color.Red.ToArgb(), Drawing.Color.Blue.ToArgb(), Drawing.Color.White.ToArgb()}, count(2) As Integer
+        Using chart As New Drawing.Bitmap(New IO.MemoryStream(png))
+            For x = 0 To chart.Width - 1
+                For y = 0 To chart.Height - 1
+                    Dim i = Array.IndexOf(colours, chart.GetPixel(x, y).ToArgb())
+                    If i >= 0 Then count(i) += 1
+                Next
+            Next
+        End Using
+        Return count
+    End Function
+
+    <Fact>
+    Public Sub BarChartDrawsBothColoursAndGridLines()
+        Dim plain = Pixels("type", "Bar", "gridlines", "None"), lined = Pixels("type", "Bar", "gridlines", "Horizontal")
+        Assert.All(plain.Take(2), Sub(n) Assert.True(n > 0))
+        Assert.True(lined(2) < plain(2), "grid lines cover white pixels")
+    End Sub
+
+    <Fact>
+    Public Sub PieChartDrawsBothColoursAndGrowsWithItsSize()
+        Dim small = Pixels("piesize", "1"), large = Pixels("piesize", "5")
+        Assert.All(small.Take(2), Sub(n) Assert.True(n > 0))
+        Assert.True(large(0) + large(1) > small(0) + small(1))
     End Sub
 
 End Class
