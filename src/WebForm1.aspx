@@ -12,9 +12,9 @@ Pie thickness <asp:DropDownList id="piethickness" runat="server"><asp:ListItem>0
 <p>Colour <asp:DropDownList id="pColor" runat="server" />
 Alternate colour <asp:DropDownList id="aColor" runat="server" />
 Title <asp:TextBox id="Title" runat="server" Text="Sales by region" /></p>
-<p>Outlines <asp:RadioButtonList id="outlines" runat="server" RepeatLayout="Flow"><asp:ListItem Selected="True">True</asp:ListItem><asp:ListItem>False</asp:ListItem></asp:RadioButtonList>
-Legend <asp:RadioButtonList id="showlegend" runat="server" RepeatLayout="Flow"><asp:ListItem Selected="True">True</asp:ListItem><asp:ListItem>False</asp:ListItem></asp:RadioButtonList>
-Values <asp:RadioButtonList id="barvalues" runat="server" RepeatLayout="Flow"><asp:ListItem Selected="True">True</asp:ListItem><asp:ListItem>False</asp:ListItem></asp:RadioButtonList>
+<p>Outlines <asp:RadioButtonList id="outlines" runat="server" RepeatLayout="Flow" RepeatDirection="Horizontal"><asp:ListItem Selected="True">True</asp:ListItem><asp:ListItem>False</asp:ListItem></asp:RadioButtonList>
+Legend <asp:RadioButtonList id="showlegend" runat="server" RepeatLayout="Flow" RepeatDirection="Horizontal"><asp:ListItem Selected="True">True</asp:ListItem><asp:ListItem>False</asp:ListItem></asp:RadioButtonList>
+Values <asp:RadioButtonList id="barvalues" runat="server" RepeatLayout="Flow" RepeatDirection="Horizontal"><asp:ListItem Selected="True">True</asp:ListItem><asp:ListItem>False</asp:ListItem></asp:RadioButtonList>
 <asp:Button id="submit" runat="server" Text="Draw" /></p>
 <blong:WebChart id="WebChart1" runat="server" Type="Bar" Format="Percent" GridLines="None" Diameter="Medium" Thickness="Thick8"
  ColorPrimary="Navy" ColorAlternate="Orange" Title="Sales by region" OutlineBars="True" ShowLegend="True" ShowValues="True">
