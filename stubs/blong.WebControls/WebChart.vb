@@ -103,7 +103,8 @@ Public Class WebChart
                     If GridLines And LineStyle.Numbered Then g.DrawString(label(max * k / 5), font, Brushes.Black, New RectangleF(0, y - 7, left - 4, 14), New StringFormat With {.Alignment = StringAlignment.Far})
                 Next
                 For i = 0 To n - 1
-                    Dim r As New RectangleF(CSng(left + slot * (i + 0.2)), CSng(bottom - height * shown(i) / max), CSng(slot * 0.6), CSng(height * shown(i) / max))
+                    Dim barHeight = CSng(height * shown(i) / max)
+                    Dim r As New RectangleF(CSng(left + slot * (i + 0.2)), bottom - barHeight, CSng(slot * 0.6), barHeight)
                     g.FillRectangle(brush(i, False), r)
                     If OutlineBars Then g.DrawRectangle(Pens.Black, r.X, r.Y, r.Width, r.Height)
                     If ShowValues Then g.DrawString(label(shown(i)), font, Brushes.Black, r.X, r.Y - 15)
