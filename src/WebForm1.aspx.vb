@@ -118,9 +118,8 @@ Public Class WebForm1
             Else
                 ' KnownColor names include system colours as well as named web colours. The lists
                 ' are filled only once and are kept across postbacks by view state.
-                Dim sColors() As String = [Enum].GetNames(GetType(Drawing.KnownColor))
                 Dim sColor As String
-                For Each sColor In sColors
+                For Each sColor In [Enum].GetNames(GetType(Drawing.KnownColor))
                     pColor.Items.Add(sColor)
                     aColor.Items.Add(sColor)
                 Next
